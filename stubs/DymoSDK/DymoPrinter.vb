@@ -30,11 +30,13 @@ Namespace Implementations
             If String.IsNullOrEmpty(folder) Then folder = "Dymo Printed Labels"
             Directory.CreateDirectory(folder)
             For copy As Integer = 1 To copies
-                Dim number As Integer = 1
-                While File.Exists(Path.Combine(folder, printerName + " " + number.ToString() + ".label"))
+                Dim number As Integer = 0
+                Dim labelFile As String
+                Do
                     number += 1
-                End While
-                DirectCast(label, DymoLabel).Document.Save(Path.Combine(folder, printerName + " " + number.ToString() + ".label"))
+                    labelFile = Path.Combine(folder, printerName + " " + number.ToString() + ".label")
+                Loop While File.Exists(labelFile)
+                DirectCast(label, DymoLabel).Document.Save(labelFile)
             Next
         End Sub
 
