@@ -361,8 +361,8 @@ Public Class Form1
             dLabel.UpdateLabelObject(SERNOTEXT, parameters(8))
             Dim SERVICETEXT As ILabelObject = dLabel.GetLabelObject("SERVICETEXT")
             dLabel.UpdateLabelObject(SERVICETEXT, parameters(9))
-            dLabel.GetLabelObject("Text_1_1_1__1")
-            dLabel.UpdateLabelObject(SERNOTEXT, parameters(8))
+            Dim Text_1_1_1__1 As ILabelObject = dLabel.GetLabelObject("Text_1_1_1__1")
+            dLabel.UpdateLabelObject(Text_1_1_1__1, parameters(8))
 
             dPrinter.PrintLabel(dLabel, dprinter2.Name, 1, False, False, 0, False, False)
         Catch ex As Exception
