@@ -96,8 +96,8 @@ Public Class Form1
         ' The printer scan and template load sit outside this Try, so anything they throw is
         ' logged by PrintLabel's handler instead of this one.
         Try
-            Dim NOTEXT As ILabelObject = dLabel.GetLabelObject("ACCNOTEXT")
-            dLabel.UpdateLabelObject(NOTEXT, parameters(3))
+            Dim ACCNOTEXT As ILabelObject = dLabel.GetLabelObject("ACCNOTEXT")
+            dLabel.UpdateLabelObject(ACCNOTEXT, parameters(3))
             Dim BARCODE As ILabelObject = dLabel.GetLabelObject("BARCODE")
             dLabel.UpdateLabelObject(BARCODE, parameters(3))
             Dim CUSTNAMETEXT As ILabelObject = dLabel.GetLabelObject("CUSTNAMETEXT")
