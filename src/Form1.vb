@@ -35,8 +35,6 @@ Public Class Form1
         Application.Exit()
     End Sub
     Private Sub PrintLabel()
-        'Get the parameters passed
-        Dim parameters() As String = Command().Split(",")
         If parameters.Length > 1 Then
             Try
                 ' An unmatched type falls through silently: nothing prints and nothing past the
